@@ -211,13 +211,13 @@ Public Class imagelist
     End Function
 
     Public Sub UpdateFileList(ByVal folder As String, ByVal nwfile() As String, ByVal mlog As String)
-        Dim ifilepath As String = "D:\wwwcsroot\MailCenter\images\"
+        Dim ifilepath As String = Server.MapPath("~/images/")
         If folder <> "picture" Then
-            ifilepath += folder + "\"
+            ifilepath += folder + "/"
         End If
         ifilepath += mlog + ".txt"
 
-        If Not IsInsideFolder("D:\wwwcsroot\MailCenter\images\", ifilepath) Then
+        If Not IsInsideFolder(Server.MapPath("~/images/"), ifilepath) Then
             Return
         End If
 

@@ -14,7 +14,7 @@ Public Class mcImageHost
   Public Function CreateMCHost(MCuName As String) As String
     Dim rslt As String = ""
     Dim mems As New mcmembers
-    Dim p As String = Server.MapPath("~/Host/" + MCuName + "/")
+    Dim p As String = Server.MapPath("~/host/" + MCuName + "/")
     If Not FileIO.FileSystem.DirectoryExists(p) Then   ' new directory under host
       Try
         FileIO.FileSystem.CreateDirectory(p)

@@ -1,0 +1,1 @@
+<%@ Application Inherits="SelleVo.Global_asax" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="MCMembers.asmx.vb" Class="SelleVo.mcmembers" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="mcImageHost.asmx.vb" Class="SelleVo.mcImageHost" %>
