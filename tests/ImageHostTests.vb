@@ -18,11 +18,17 @@ Public Class ImageHostTests
         Assert.Equal("Directory Exist.", Post(Service, "CreateMCHost", "MCuName", user).Value)
     End Sub
 
-    <Fact>
-    Public Sub FileListShowsHostedList()
+    ' A user made by CreateMCHost whose logo list holds x.png and y.png.
+    Private Shared Function HostWithLogoList() As String
         Dim user As String = NewName()
         Post(Service, "CreateMCHost", "MCuName", user)
         WriteLines("host/" & user & "/logo.txt", "x.png", "y.png")
+        Return user
+    End Function
+
+    <Fact>
+    Public Sub FileListShowsHostedList()
+        Dim user As String = HostWithLogoList()
         Dim page As String = GetPage("mcFileList.aspx?folder=logo&uname=" & user)
         Assert.Contains("<img src=""host/" & user & "/y.png"" alt=""y.png"" width=""100""", page)
         Assert.Equal("x.png,y.png", FileList(page))
@@ -34,9 +40,7 @@ Public Class ImageHostTests
 
     <Fact>
     Public Sub FileListDeleteRemovesFileAndListEntry()
-        Dim user As String = NewName()
-        Post(Service, "CreateMCHost", "MCuName", user)
-        WriteLines("host/" & user & "/logo.txt", "x.png", "y.png")
+        Dim user As String = HostWithLogoList()
         WriteLines("host/" & user & "/x.png")
         Dim page As String = GetPage("mcFileList.aspx?folder=logo&uname=" & user & "&cmnd=del&fln=x.png")
         Assert.False(File.Exists(Path.Combine(Root, "host", user, "x.png")))
