@@ -87,7 +87,7 @@ Public Class mcmembers
 
   <WebMethod()> _
   Public Function GetAllUsers() As String()
-    Dim roles() As String = New String(0) {}
+    Dim roles() As String = New String(-1) {}
     For Each m As MembershipUser In _
             Membership.GetAllUsers()
       ReDim Preserve roles(roles.Length)
@@ -101,6 +101,7 @@ Public Class mcmembers
   Public Function GetUserInfo(UserName As String) As String()
     Dim roles(3) As String
     Dim roleInfo As MembershipUser = Membership.GetUser(UserName, False)
+    If roleInfo Is Nothing Then Return Nothing
     roles(0) = roleInfo.UserName
     roles(1) = "Password"
     roles(2) = roleInfo.Email

@@ -95,7 +95,7 @@ Public Class imagelist
 
         Next
 
-        If imgcnt < 3 Then
+        If imgcnt > 0 Then
             For imgrc = 1 To 3 - imgcnt
                 imgtd = New HtmlTableCell
                 imgtr.Cells.Add(imgtd)
@@ -235,7 +235,7 @@ Public Class imagelist
         fs = Nothing
     End Sub
 
-    Private Shared Function IsInsideFolder(ByVal baseDir As String, ByVal fullPath As String) As Boolean
+    Friend Shared Function IsInsideFolder(ByVal baseDir As String, ByVal fullPath As String) As Boolean
         Dim root As String = System.IO.Path.GetFullPath(baseDir)
         If Not root.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) Then
             root += System.IO.Path.DirectorySeparatorChar

@@ -62,7 +62,7 @@ Public Class mcFileList
         End If
       End If
     Next
-    If (irow < 3) Then
+    If (irow > 0) Then
       For j As Integer = 1 To 3 - irow
         iCell = New HtmlTableCell
         tr.Cells.Add(iCell)
@@ -120,7 +120,7 @@ Public Class mcFileList
       If (imgflst(j) = img) Then  ' remove file
         Dim banpath As String = "~/host/" + uname + "/"
         banpath = Server.MapPath(banpath + imgflst(j))
-        File.Delete(banpath)
+        If imagelist.IsInsideFolder(Server.MapPath("~/host/"), banpath) Then File.Delete(banpath)
       Else
         ReDim Preserve fileList(0 To i)
         fileList(i) = imgflst(j)
@@ -139,6 +139,7 @@ Public Class mcFileList
     bannerpath = Server.MapPath(bannerpath)
     Try
       Dim filePath As String = bannerpath + folder + ".txt"
+      If Not imagelist.IsInsideFolder(Server.MapPath("~/host/"), filePath) Then Return bannerlist
       ' Create an instance of StreamReader to read from a file.
       Using sr As New StreamReader(filePath)
         Dim line As String
@@ -162,6 +163,7 @@ Public Class mcFileList
   Public Sub UpdateFileList(ByVal folder As String, nwfile As String(), ByVal mlog As String)
     Dim bannerpath As String = "~/host/" + mlog + "/"
     bannerpath = Server.MapPath(bannerpath)
+    If Not imagelist.IsInsideFolder(Server.MapPath("~/host/"), bannerpath + folder + ".txt") Then Return
     Dim filest As New FileStream(bannerpath + folder + ".txt", FileMode.Create, FileAccess.Write)
     Dim fsw As New StreamWriter(filest)
     For i As Integer = 0 To UBound(nwfile)

@@ -15,6 +15,7 @@ Public Class mcImageHost
     Dim rslt As String = ""
     Dim mems As New mcmembers
     Dim p As String = Server.MapPath("~/host/" + MCuName + "/")
+    If Not imagelist.IsInsideFolder(Server.MapPath("~/host/"), p) Then Return rslt
     If Not FileIO.FileSystem.DirectoryExists(p) Then   ' new directory under host
       Try
         FileIO.FileSystem.CreateDirectory(p)
@@ -48,6 +49,7 @@ Public Class mcImageHost
       ds.Tables("MailStatus").Columns.Add(c)
     Next
     Dim spath As String = Server.MapPath("~/MailStatus/" + username + "/MailStatus.txt")
+    If Not imagelist.IsInsideFolder(Server.MapPath("~/MailStatus/"), spath) Then Return Nothing
     Try
       ' Create an instance of StreamReader to read from a file.
       Using sr As New StreamReader(spath)
@@ -59,6 +61,7 @@ Public Class mcImageHost
           If line Is Nothing Then Exit Do     ' end of file
           ' get the values from the tilde delimited line
           Dim astr() As String = Split(line, "~")
+          If astr.Length < 6 Then Continue Do
           If (astr(1) = mailID) Then                                      ' status file for the specified mailshake
             Dim dr As DataRow = ds.Tables("MailStatus").NewRow()          ' create table row
             dr.BeginEdit()
@@ -91,6 +94,7 @@ Public Class mcImageHost
       ds.Tables("Unsubscribe").Columns.Add(c)
     Next
     Dim spath As String = Server.MapPath("~/MailStatus/" + username + "/Unsubscribe.txt")
+    If Not imagelist.IsInsideFolder(Server.MapPath("~/MailStatus/"), spath) Then Return Nothing
     Try
       ' Create an instance of StreamReader to read from a file.
       Using sr As New StreamReader(spath)
@@ -102,6 +106,7 @@ Public Class mcImageHost
           If line Is Nothing Then Exit Do     ' end of file
           ' get the values from the tilde delimited line
           Dim astr() As String = Split(line, "~")
+          If astr.Length < 6 Then Continue Do
           Dim dr As DataRow = ds.Tables("Unsubscribe").NewRow()          ' create table row
           dr.BeginEdit()
           dr.Item(0) = astr(0)

@@ -51,6 +51,7 @@ Public Class MembersTests
         Dim users() As String = Values(Post(Service, "GetAllUsers"), "string")
         Assert.Contains(first, users)
         Assert.Contains(second, users)
+        Assert.DoesNotContain("", users)
     End Sub
 
     <Fact>
@@ -58,6 +59,7 @@ Public Class MembersTests
         Dim user As String = NewUser()
         Dim info() As String = Values(Post(Service, "GetUserInfo", "UserName", user), "string")
         Assert.Equal({user, "Password", user & "@example.com"}, info.Take(3))
+        Assert.Empty(Values(Post(Service, "GetUserInfo", "UserName", NewName()), "string"))
     End Sub
 
     <Fact>
