@@ -15,8 +15,7 @@ Public Class mcmembers
   <WebMethod()> _
   Public Function ValidateLogin(UserName As String, Password As String) As Boolean
 
-    Dim valid As Boolean = Membership.ValidateUser(UserName, Password)
-    Return valid
+    Return Membership.ValidateUser(UserName, Password)
   End Function
 
 
@@ -65,14 +64,12 @@ Public Class mcmembers
 
   <WebMethod()> _
   Public Function GetUserRoles(UserName As String) As String()
-    Dim userRoles() As String = Roles.GetRolesForUser(UserName)
-    Return userRoles
+    Return Roles.GetRolesForUser(UserName)
   End Function
 
   <WebMethod()> _
   Public Function GetAllRoles() As String()
-    Dim roleList() As String = Roles.GetAllRoles()
-    Return roleList
+    Return Roles.GetAllRoles()
   End Function
 
   <WebMethod()> _
@@ -87,25 +84,25 @@ Public Class mcmembers
 
   <WebMethod()> _
   Public Function GetAllUsers() As String()
-    Dim roles() As String = New String(-1) {}
+    Dim users() As String = New String(-1) {}
     For Each m As MembershipUser In _
             Membership.GetAllUsers()
-      ReDim Preserve roles(roles.Length)
-      roles(UBound(roles)) = m.UserName
+      ReDim Preserve users(users.Length)
+      users(UBound(users)) = m.UserName
     Next
-    Return roles
+    Return users
 
   End Function
 
   <WebMethod()> _
   Public Function GetUserInfo(UserName As String) As String()
-    Dim roles(3) As String
-    Dim roleInfo As MembershipUser = Membership.GetUser(UserName, False)
-    If roleInfo Is Nothing Then Return Nothing
-    roles(0) = roleInfo.UserName
-    roles(1) = "Password"
-    roles(2) = roleInfo.Email
-    Return roles
+    Dim info(3) As String
+    Dim member As MembershipUser = Membership.GetUser(UserName, False)
+    If member Is Nothing Then Return Nothing
+    info(0) = member.UserName
+    info(1) = "Password"
+    info(2) = member.Email
+    Return info
   End Function
 
 
