@@ -13,7 +13,6 @@ Public Class mcImageHost
   <WebMethod()> _
   Public Function CreateMCHost(MCuName As String) As String
     Dim rslt As String = ""
-    Dim mems As New mcmembers
     Dim p As String = Server.MapPath("~/host/" + MCuName + "/")
     If Not imagelist.IsInsideFolder(Server.MapPath("~/host/"), p) Then Return rslt
     If Not FileIO.FileSystem.DirectoryExists(p) Then   ' new directory under host
@@ -73,8 +72,6 @@ Public Class mcImageHost
             dr.Item(5) = astr(5)
             dr.EndEdit()
             ds.Tables("MailStatus").Rows.Add(dr)                         ' add row to the table
-            ds.Tables("MailStatus").GetChanges()
-
           End If
         Loop Until line Is Nothing
       End Using
@@ -117,8 +114,6 @@ Public Class mcImageHost
           dr.Item(5) = astr(5)
           dr.EndEdit()
           ds.Tables("Unsubscribe").Rows.Add(dr)                         ' add row to the table
-          ds.Tables("Unsubscribe").GetChanges()
-
         Loop Until line Is Nothing
       End Using
     Catch ex As Exception
