@@ -153,8 +153,8 @@ Public Class imagelist
     End Function
 
     Public Function RemoveFile(ByVal imgflst() As String, ByVal folder As String, ByVal img As String, ByVal uname As String) As String()
-        Dim av As Integer = 0
-        Dim mylst(av) As String
+        Dim count As Integer = 0
+        Dim fileList(count) As String
         Dim im As Integer
         For im = 0 To UBound(imgflst)
 
@@ -168,54 +168,54 @@ Public Class imagelist
                     System.IO.File.Delete(ifilepath)
                 End If
             Else
-                ReDim Preserve mylst(av)
-                mylst(av) = imgflst(im)
-                av += 1
+                ReDim Preserve fileList(count)
+                fileList(count) = imgflst(im)
+                count += 1
             End If
         Next
-        UpdateFileList(folder, mylst, uname)
-        Return mylst
+        UpdateFileList(folder, fileList, uname)
+        Return fileList
 
     End Function
 
 
-    Public Function ImageFilesList(ByVal folder As String, ByVal mlog As String) As String()
-        Dim bcnt As Integer = 0
-        Dim icnt(0) As String
+    Public Function ImageFilesList(ByVal folder As String, ByVal uname As String) As String()
+        Dim count As Integer = 0
+        Dim fileList(0) As String
 
         Dim ifilepath As String = "~/images/"
         If folder <> "picture" Then
             ifilepath += folder + "/"
         End If
-        ifilepath += mlog + ".txt"
+        ifilepath += uname + ".txt"
 
         Try
             Dim path As String = Server.MapPath(ifilepath)
             If Not IsInsideFolder(Server.MapPath("~/images/"), path) Then
-                Return icnt
+                Return fileList
             End If
             Using sr As New System.IO.StreamReader(path)
                 While True
                     Dim ln As String = sr.ReadLine()
                     If ln Is Nothing Then Exit While
-                    ReDim Preserve icnt(bcnt)
-                    icnt(bcnt) = ln
-                    bcnt += 1
+                    ReDim Preserve fileList(count)
+                    fileList(count) = ln
+                    count += 1
                 End While
             End Using
         Catch ex As Exception
 
         End Try
-        Return icnt
+        Return fileList
 
     End Function
 
-    Public Sub UpdateFileList(ByVal folder As String, ByVal nwfile() As String, ByVal mlog As String)
+    Public Sub UpdateFileList(ByVal folder As String, ByVal nwfile() As String, ByVal uname As String)
         Dim ifilepath As String = Server.MapPath("~/images/")
         If folder <> "picture" Then
             ifilepath += folder + "/"
         End If
-        ifilepath += mlog + ".txt"
+        ifilepath += uname + ".txt"
 
         If Not IsInsideFolder(Server.MapPath("~/images/"), ifilepath) Then
             Return

@@ -7,25 +7,25 @@ Public Class mcFileList
     Response.Expires = 0
     Dim fldr As String = Request.Item("folder")
     Dim usr As String = Request.Item("uname")
-    Dim dta() As String
+    Dim fileList() As String
     If String.IsNullOrEmpty(usr) Then
       usr = "guest"
     End If
 
-    dta = ImageFilesList(fldr, usr)
+    fileList = ImageFilesList(fldr, usr)
     If (Request.Item("cmnd") = "del") Then   ' remove file
-      dta = RemoveFile(dta, fldr, Request.Item("fln"), usr)
+      fileList = RemoveFile(fileList, fldr, Request.Item("fln"), usr)
     End If
-    For i As Integer = 0 To dta.Length - 1
-      il += dta(i) + ","
+    For i As Integer = 0 To fileList.Length - 1
+      il += fileList(i) + ","
     Next    ' send file list to MC
     il = il.Trim(","c)
     Select Case fldr
       Case "banner"
         '~ send to user mc to display list of images
-        ImageListBox.Controls.Add(BannerTable(dta, usr))
+        ImageListBox.Controls.Add(BannerTable(fileList, usr))
       Case Else
-        ImageListBox.Controls.Add(ImageTable(fldr, dta, usr))
+        ImageListBox.Controls.Add(ImageTable(fldr, fileList, usr))
     End Select
   End Sub
 
@@ -132,9 +132,9 @@ Public Class mcFileList
   End Function
 
   '~ Make a list of the banners folder
-  Function ImageFilesList(ByVal folder As String, ByVal mlog As String) As String()
+  Function ImageFilesList(ByVal folder As String, ByVal uname As String) As String()
     Dim f As Integer = 0
-    Dim bannerpath As String = "~/host/" + mlog + "/"
+    Dim bannerpath As String = "~/host/" + uname + "/"
     Dim bannerlist(0) As String
     bannerpath = Server.MapPath(bannerpath)
     Try
@@ -160,8 +160,8 @@ Public Class mcFileList
   End Function
 
   '~ Update the list of file in te specified folder
-  Public Sub UpdateFileList(ByVal folder As String, nwfile As String(), ByVal mlog As String)
-    Dim bannerpath As String = "~/host/" + mlog + "/"
+  Public Sub UpdateFileList(ByVal folder As String, nwfile As String(), ByVal uname As String)
+    Dim bannerpath As String = "~/host/" + uname + "/"
     bannerpath = Server.MapPath(bannerpath)
     If Not imagelist.IsInsideFolder(Server.MapPath("~/host/"), bannerpath + folder + ".txt") Then Return
     Dim filest As New FileStream(bannerpath + folder + ".txt", FileMode.Create, FileAccess.Write)
